@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="CreateCC.aspx.vb" Inherits="CreateCC" Title="GroundPay" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="CreateCC.aspx.vb" Inherits="CreateCC" Title="GroundPay" %>
 
 <!DOCTYPE html>
 

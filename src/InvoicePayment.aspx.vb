@@ -78,6 +78,7 @@ Public Class InvoicePayment
         Try
             Dim sHostedPaymentsAccountId As String = Request.Form("HostedPaymentsAccountId")
             If sHostedPaymentsAccountId IsNot Nothing AndAlso sHostedPaymentsAccountId > "" Then
+                m_ConnectString = Functions.GetConnectStringByCustCode(hdCustCode.Value)
                 Dim sURL As String = GroundPayAPI.GetELROLIAGroundPayFunctionURL(GroundPayAPI.GPFuncName.ChargeByHostedPaymentsAccountId)
                 Dim sParams As String = String.Format("{0}[$]{1}[$]{2}[$]{3}[$]{4}[$]{5}[$]{6}[$]{7}[$]{8}", hdCustCode.Value, hdCustomerID.Value, hdTripID.Value, sHostedPaymentsAccountId,
                                                       txtCardBilling.Text, Zip.Text, ddlCountry.SelectedValue, NameOnAccount.Value, hdAmount.Value)
