@@ -8,7 +8,8 @@
     <meta name="viewport" content="width=device-width, initial-scale=1.0" />
     
     <script src="Javascript/jquery-3.5.1.min.js"></script>
-    <script src="https://hostedpayments-ext.fullsteampay.net/js/hostedcontrols/2.0.0/fullsteam.hostedcontrols.js" type="text/javascript"></script>
+    <script src="<%= Utils.GetConfigKey("HostedControlsScriptURL", "") %>" type="text/javascript"></script>
+    <script src="Javascript/CreateCC.js"></script>
     <title>Add Credit Card</title>
     <link href="Css/LC.css?version=1.0" rel="stylesheet" />
 </head>

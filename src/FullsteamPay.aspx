@@ -1,0 +1,1 @@
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="FullsteamPay.aspx.vb" Inherits="FullsteamPay" %>
