@@ -2,7 +2,6 @@ Imports System.IO
 Imports System.Net
 Imports System.Text
 Imports System.Text.RegularExpressions
-Imports System.Web
 
 ''' <summary>Requests to the started site, made as a browser makes them, redirects not followed.</summary>
 Public Class Site
@@ -20,7 +19,7 @@ Public Class Site
         If form IsNot Nothing Then
             request.Method = "POST"
             request.ContentType = "application/x-www-form-urlencoded"
-            Dim data As Byte() = Encoding.UTF8.GetBytes(String.Join("&", form.Select(Function(p) p.Key & "=" & HttpUtility.UrlEncode(p.Value))))
+            Dim data As Byte() = Encoding.UTF8.GetBytes(String.Join("&", form.Select(Function(p) p.Key & "=" & WebUtility.UrlEncode(p.Value))))
             request.GetRequestStream().Write(data, 0, data.Length)
         End If
         Dim response As HttpWebResponse
@@ -60,7 +59,7 @@ Public Class Site
         For Each match As Match In Regex.Matches(Body, "<input[^>]*>")
             Dim name As Match = Regex.Match(match.Value, " name=""([^""]+)""")
             If name.Success Then
-                fields(name.Groups(1).Value) = HttpUtility.HtmlDecode(Regex.Match(match.Value, " value=""([^""]*)""").Groups(1).Value)
+                fields(name.Groups(1).Value) = WebUtility.HtmlDecode(Regex.Match(match.Value, " value=""([^""]*)""").Groups(1).Value)
             End If
         Next
         For Each match As Match In Regex.Matches(Body, "<select name=""([^""]+)""[\s\S]*?</select>")
