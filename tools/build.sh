@@ -7,6 +7,6 @@ for project in stubs/SqlServer/SqlServer.vbproj stubs/PaymentApi/PaymentApi.vbpr
   dotnet build "$project" -nologo -v q -o run/bin
 done
 if [ ! -f src/Javascript/jquery-3.5.1.min.js ]; then
-  (cd run && npm install --no-save --silent jquery@3.5.1 >/dev/null)
+  mkdir -p run && npm install --prefix run --no-save --silent jquery@3.5.1 >/dev/null
   cp run/node_modules/jquery/dist/jquery.min.js src/Javascript/jquery-3.5.1.min.js
 fi
