@@ -223,7 +223,7 @@
                 } else {
                     // SUCCESS. NO Errors. Process the form with Server Post.
                     tokenPayment = response;
-                    $.post('FullsteamPay.aspx', response, submitTransData);
+                    $.post('FullsteamPay.aspx', response, function (data) { submitTransData(null, data); }, 'text');
 
                 }
             };

@@ -9,6 +9,10 @@ var FullsteamHostedControls = (function () {
             input.id = 'hostedCardNumber';
             input.autocomplete = 'off';
             label.insertAdjacentElement('afterend', input);
+            var error = document.createElement('span');
+            error.id = 'fullsteam-hosted-cardNumber-error';
+            error.className = 'text-danger';
+            input.insertAdjacentElement('afterend', error);
         }
     });
     function value(id) {
