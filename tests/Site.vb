@@ -1,8 +1,3 @@
-Imports System.IO
-Imports System.Net
-Imports System.Text
-Imports System.Text.RegularExpressions
-
 ''' <summary>Requests to the started site, made as a browser makes them, redirects not followed.</summary>
 Public Class Site
     Public Shared ReadOnly BaseURL As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8080/")

@@ -1,7 +1,3 @@
-Imports System.Configuration
-Imports System.Data.SqlClient
-Imports System.Web.UI.WebControls
-
 ''' <summary>
 ''' Database look-ups shared by the pages. Each customer code has its own database, whose
 ''' connection string is kept in the LCS database named by connection string sqlConnectionStringLCS.

@@ -1,7 +1,3 @@
-Imports System.Configuration
-Imports System.Net
-Imports System.Text
-
 ''' <summary>
 ''' Calls the payment API. Each function's address is a base URL from appSettings followed by the
 ''' function name; the parameters travel as the text body of a POST and the reply text is returned.

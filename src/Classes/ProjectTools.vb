@@ -1,7 +1,3 @@
-Imports System.IO
-Imports System.Security.Cryptography
-Imports System.Text
-
 ''' <summary>
 ''' AES encryption of the link and result values (key LinkKey) and of the payment API parameters
 ''' (keys GroundPayAESKey and GroundPayAES256Key), all from web.config. Each output is the random

@@ -1,5 +1,3 @@
-Imports System.Configuration
-
 Public Class Utils
 
     Public Shared Function ObjectToString(value As Object) As String

@@ -7,11 +7,6 @@
 '   POST /hosted/register  where that script registers an entered card; answers its hosted
 '                         payments account id.
 ' Cards live in memory for the run. Usage: mono PaymentApiStandIn.exe <port>
-Imports System.IO
-Imports System.Net
-Imports System.Text
-Imports System.Web
-Imports Newtonsoft.Json.Linq
 
 Module PaymentApiStandIn
     Private Class HostedCard

@@ -3,13 +3,6 @@
 ' RPC calls) and hands every statement to SQLite through Mono.Data.Sqlite: one database file per
 ' Initial Catalog, made at start from src/App_Data/<catalog>.sql. Listens on 127.0.0.1 only.
 ' Usage: mono SqlServerStandIn.exe <port> <folder of the .sql files> <folder for database files>
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Text.RegularExpressions
-Imports System.Threading
-Imports Mono.Data.Sqlite
 
 Module SqlServerStandIn
     Private schemaFolder As String
