@@ -44,19 +44,23 @@
                         <div id="divExpirationCard" class="info-group" clientidmode="Static" runat="server">
                             <select id="maxExpireMonth"><option value="">Month *</option><option value="01">01</option><option value="02">02</option><option value="03">03</option><option value="04">04</option><option value="05">05</option><option value="06">06</option><option value="07">07</option><option value="08">08</option><option value="09">09</option><option value="10">10</option><option value="11">11</option><option value="12">12</option></select>
                             <select id="maxExpireYear"><option value="">Year *</option><option>2027</option><option>2028</option><option>2029</option><option>2030</option><option>2031</option></select>
+                            <span class="text-danger" id="fullsteam-hosted-expiration-error"></span>
                         </div>
                         <div id="divCVV" class="info-group" clientidmode="Static" runat="server">CVV: <input type="text" id="cvv" name="cvv" /></div>
                         <div class="info-group">
                             <div id="divNameCard" class="info-label" clientidmode="Static" runat="server">Name on card:<span class="Require">* </span></div>
                             <input type="text" class="hosted-control" id="NameOnAccount" name="NameOnAccount" clientidmode="Static" runat="server" />
+                            <span class="text-danger" id="fullsteam-hosted-NameOnAccount-error"></span>
                         </div>
                         <div id="divBilling" class="info-group" clientidmode="Static" runat="server">
                             <div class="info-label">Card billing street address:<span id="starStreet" class="Require" runat="server">* </span></div>
                             <asp:TextBox ID="txtCardBilling" runat="server" ClientIDMode="Static" CssClass="hosted-control"></asp:TextBox>
+                            <span class="text-danger" id="fullsteam-hosted-txtCardBilling-error"></span>
                         </div>
                         <div id="divPostal" class="info-group" clientidmode="Static" runat="server">
                             <div class="info-label">Zip/Postal code:<span id="starZip" class="Require" runat="server">* </span></div>
                             <asp:TextBox ID="Zip" runat="server" ClientIDMode="Static" CssClass="hosted-control"></asp:TextBox>
+                            <span class="text-danger" id="fullsteam-hosted-Zip-error"></span>
                         </div>
                         <div id="div1" class="info-group" clientidmode="Static" runat="server">
                             <div class="info-label">Country:<span id="Span4" class="Require" runat="server">* </span></div>
@@ -75,7 +79,12 @@
         let eBalance = "<%= GetAuthenticationKey() %>";
         function PayInvoice() {
             FullsteamHostedControls.validateCreditCard(function (error, response) {
-                if (!error) {
+                if (error) {
+                    $(".text-danger").empty();
+                    for (let i = 0; i < error.length; i++) {
+                        $("#fullsteam-hosted-" + error[i].control + "-error").append(error[i].message + "<br />");
+                    }
+                } else {
                     SaveData(0, response.hostedPaymentsAccountId, 0);
                 }
             }, "Waiting....");

@@ -17,12 +17,9 @@ function Posthead_CreateCC(headerId) {
     };
 }
 
-// Shows (true) or hides (false) the processing block; "All" also clears the error messages.
+// Shows (true) or hides (false) the processing block; the server's message in lbMessage stays.
 function ToggleTextBlock(show, which) {
     $('#loading').toggle(show);
-    if (which === 'All') {
-        $('.text-danger').empty();
-    }
 }
 
 // Posts the form back to the same page with the hosted payments account id, so the server
