@@ -91,7 +91,10 @@ Partial Public Class CreateCC
                 ' message format, so reordering arguments changes what each position carries.
                 sParamPreAuthByHostedPaymentsAccountId = String.Format("{0}[$]{1}[$]{2}[$]{3}[$]{4}[$]{5}[$]{6}[$]{7}[$]{8}", hdCustCode.Value, hdCustomerID.Value, hdTripID.Value, hostedPaymentAccountId, txtCardBilling.Text, Zip.Text, sCodeCountry, NameOnAccount.Value, iOwnerID)
                 json = CallPreAuthByHostedPaymentsAccountId(sURL, sParamPreAuthByHostedPaymentsAccountId)
-                If json.isSuccessful Then
+                If json Is Nothing Then
+                    ' The call or its reply failed: nothing is stored, and the customer is told.
+                    lbMessage.InnerText = Result.GetResultMessage(GroundPayAPI.UpdateResult.Card_failed)
+                ElseIf json.isSuccessful Then
                     ' Checked again with Date.MinValue before anything is written; any nonzero
                     ' status ends the request here with no update, message or redirect.
                     Dim checkReq As String = ResdetailExtensionService.CheckiDataCustomerReq(hdInvoiceNumReq.Value, m_ConnectString, Date.MinValue)

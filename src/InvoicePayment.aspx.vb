@@ -83,7 +83,9 @@ Public Class InvoicePayment
                 Dim sParams As String = String.Format("{0}[$]{1}[$]{2}[$]{3}[$]{4}[$]{5}[$]{6}[$]{7}[$]{8}", hdCustCode.Value, hdCustomerID.Value, hdTripID.Value, sHostedPaymentsAccountId,
                                                       txtCardBilling.Text, Zip.Text, ddlCountry.SelectedValue, NameOnAccount.Value, hdAmount.Value)
                 Dim result As GroundpayResponse = CallChargeByHostedPaymentsAccountId(sURL, sParams)
-                If result.isSuccessful = True Then
+                If result Is Nothing Then
+                    Me.rediectToResultPage(GroundPayAPI.UpdateResult.Card_failed)
+                ElseIf result.isSuccessful = True Then
                     divMessage.InnerHtml = "Your credit card has already been added."
                     divMessage.Visible = True
                     divcontain.Visible = False
@@ -308,13 +310,13 @@ Public Class InvoicePayment
                 cmd.Parameters.AddWithValue("@customerid", customerID)
                 Dim reader As SqlDataReader = cmd.ExecuteReader()
                 While reader.Read
-                    lblCompany.Text = reader("Company")
-                    lblFirstName.Text = reader("first_name")
-                    lblLastName.Text = reader("last_name")
-                    lblEmail.Text = reader("Email")
-                    lblAddress.Text = reader("address2")
+                    lblCompany.Text = Utils.ObjectToString(reader("Company"))
+                    lblFirstName.Text = Utils.ObjectToString(reader("first_name"))
+                    lblLastName.Text = Utils.ObjectToString(reader("last_name"))
+                    lblEmail.Text = Utils.ObjectToString(reader("Email"))
+                    lblAddress.Text = Utils.ObjectToString(reader("address2"))
                     lblCityStateZip.Text = reader("city") & "," & reader("State") & "," & reader("Zip")
-                    lblCountry.Text = reader("country")
+                    lblCountry.Text = Utils.ObjectToString(reader("country"))
 
                 End While
                 connCust.Close()

@@ -80,7 +80,11 @@ Partial Public Class UpdateCC
                             ' Formatting with "00" makes the month match the list values "01"
                             ' through "12"; for example, March becomes "03".
                             ddlHostedExpirationMonth.SelectedValue = currentDate.Month.ToString("00")
-                            ddlHostedExpirationYear.SelectedValue = currentDate.Year
+                            ' A card that expired before this year has no year in the list and
+                            ' keeps the first year shown.
+                            If ddlHostedExpirationYear.Items.FindByValue(currentDate.Year) IsNot Nothing Then
+                                ddlHostedExpirationYear.SelectedValue = currentDate.Year
+                            End If
                             txtCardBilling.Text = accthist.Card_Street
                             Zip.Text = accthist.Card_zip
                             hdAccthistKey.Value = accthist.AcctHistKey

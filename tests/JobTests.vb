@@ -85,6 +85,8 @@ Public Class JobTests
         StringAssert.Contains("Total: 89.99$", page.Body)
         StringAssert.Contains("Invoice: #5002", page.Body)
         StringAssert.Contains("Toronto,ON,M5V1K4", page.Body)
+        Site.Query("update customer set company = null where customerid = 1001")
+        StringAssert.Contains("New York,NY,10001", Site.Open(Site.Link("InvoicePayment", "5001", "1001", "LIMO1")).Body)
         Dim expired As String = "InvoicePayment.aspx?Info=" & ProjectTools.Encrypt("5002[[!]]1002[[!]]LIMO1[[!]]" & DateTime.Now.AddDays(-3).ToString("yyyy-MM-dd HH:mm:ss"))
         Assert.AreEqual(0, Site.Open(expired).ResultCode())
         StringAssert.Contains("Your Link Is Invalid!.", Site.Open("InvoicePayment.aspx").Body)
