@@ -167,11 +167,11 @@ Partial Public Class CreateCC
                     If hdCustomerID.Value = "0" Then
                         CardInfo = String.Format("{0}[!]{1}[!]{2}[!]{3}[!]{4}[!]{5}[!]{6}", hdCustCode.Value, 1, paymentMethod, CardToken, NameOnCard, CardLast4, sYear)
                         StrCardNumberToken = String.Format("{0}[!]{1}[!]{2}[!]{3}[!]{4}[!]", CardInfo, sMonthExpDate, sBillToAddress, sZip, sCodeCountry)
-                        rediectToResultPage(1, paymentMethod, CardToken, StrCardNumberToken)
+                        redirectToResultPage(1, paymentMethod, CardToken, StrCardNumberToken)
                     ElseIf hdLcType.Value = "1" Then
-                        rediectToResultPage(1, paymentMethod, CardToken)
+                        redirectToResultPage(1, paymentMethod, CardToken)
                     Else
-                        rediectToResultPage(1, paymentMethod)
+                        redirectToResultPage(1, paymentMethod)
                     End If
                 Else
                     ' Shows the first response detail message and stays on the page; nothing is
@@ -214,14 +214,14 @@ Partial Public Class CreateCC
                             divMessage.Visible = True
                             divcontain.Visible = False
                             hdTripID.Value = ""
-                            rediectToResultPage(0)
+                            redirectToResultPage(0)
                             Return
                         End If
                     Else
                         divMessage.InnerHtml = "Your Link Is Invalid!."
                         divMessage.Visible = True
                         divcontain.Visible = False
-                        rediectToResultPage(0)
+                        redirectToResultPage(0)
                         Return
                     End If
                     If hdLcType.Value = 1 Then
@@ -242,7 +242,7 @@ Partial Public Class CreateCC
                         divMessage.Visible = True
                         divcontain.Visible = False
                         hdTripID.Value = ""
-                        rediectToResultPage(0)
+                        redirectToResultPage(0)
                         Return
                     End If
 
@@ -254,11 +254,11 @@ Partial Public Class CreateCC
                         divcontain.Visible = False
                         hostedPaymentAccountIdform.Visible = False
                         If iCheckReq = 1 Then
-                            rediectToResultPage(2)
+                            redirectToResultPage(2)
                         ElseIf iCheckReq = 4 Then
-                            rediectToResultPage(3)
+                            redirectToResultPage(3)
                         Else
-                            rediectToResultPage(0)
+                            redirectToResultPage(0)
                         End If
                     End If
                     divSuccessMessage.Visible = False
@@ -410,7 +410,7 @@ Partial Public Class CreateCC
     ''' "ABC[!]1[!]3[!][!]" when no token is given; a supplied sParam is sent verbatim. Passing
     ''' False to Redirect leaves the caller running after this returns.
     ''' </summary>
-    Private Sub rediectToResultPage(ByVal result As Integer, Optional iPaymentMethod As Integer = 0, Optional sToken As String = "", Optional sParam As String = "")
+    Private Sub redirectToResultPage(ByVal result As Integer, Optional iPaymentMethod As Integer = 0, Optional sToken As String = "", Optional sParam As String = "")
         If sParam = "" Then
             sParam = $"{hdCustCode.Value}[!]{result}[!]{iPaymentMethod}[!]{sToken}[!]"
         End If

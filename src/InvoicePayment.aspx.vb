@@ -84,7 +84,7 @@ Public Class InvoicePayment
                                                       txtCardBilling.Text, Zip.Text, ddlCountry.SelectedValue, NameOnAccount.Value, hdAmount.Value)
                 Dim result As GroundpayResponse = CallChargeByHostedPaymentsAccountId(sURL, sParams)
                 If result Is Nothing Then
-                    Me.rediectToResultPage(GroundPayAPI.UpdateResult.Card_failed)
+                    Me.redirectToResultPage(GroundPayAPI.UpdateResult.Card_failed)
                 ElseIf result.isSuccessful = True Then
                     divMessage.InnerHtml = "Your credit card has already been added."
                     divMessage.Visible = True
@@ -128,7 +128,7 @@ Public Class InvoicePayment
                         divMessage.Visible = True
                         divcontain.Visible = False
                         hdTripID.Value = ""
-                        rediectToResultPage(0)
+                        redirectToResultPage(0)
                         Return
                     End If
                     Dim dtDateTimeStamp As Date = CDate(Functions.GetDateTimeStamp(m_ConnectString))
@@ -138,7 +138,7 @@ Public Class InvoicePayment
                         divMessage.Visible = True
                         divcontain.Visible = False
                         hdTripID.Value = ""
-                        rediectToResultPage(0)
+                        redirectToResultPage(0)
                         Return
                     End If
 
@@ -149,11 +149,11 @@ Public Class InvoicePayment
                         divcontain.Visible = False
                         hostedPaymentAccountIdform.Visible = False
                         If (sReultMessage = GroundPayAPI.PaymethodUpdateStatus.CallELROLIA_Card_Failed) Then ' call ELROLIA Card failed
-                            Me.rediectToResultPage(GroundPayAPI.UpdateResult.Card_failed)
+                            Me.redirectToResultPage(GroundPayAPI.UpdateResult.Card_failed)
                         ElseIf (sReultMessage = GroundPayAPI.PaymethodUpdateStatus.Invalid_Link) Then
-                            Me.rediectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
+                            Me.redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                         Else 'internal error
-                            Me.rediectToResultPage(GroundPayAPI.UpdateResult.Unkown)
+                            Me.redirectToResultPage(GroundPayAPI.UpdateResult.Unkown)
                         End If
                     End If
                     divSuccessMessage.Visible = False
@@ -326,7 +326,7 @@ Public Class InvoicePayment
             log.Error(ex)
         End Try
     End Sub
-    Private Sub rediectToResultPage(ByVal result As Integer, Optional ByVal iPaymentMethod As Integer = 0, Optional ByVal sToken As String = "")
+    Private Sub redirectToResultPage(ByVal result As Integer, Optional ByVal iPaymentMethod As Integer = 0, Optional ByVal sToken As String = "")
         Dim sParams As String = String.Format("{0}[!]{1}[!]{2}[!]{3}[!]", hdCustCode.Value, result, iPaymentMethod, sToken)
         Response.Redirect(String.Format("Result.aspx?result={0}", ProjectTools.Encrypt(sParams)), False)
     End Sub

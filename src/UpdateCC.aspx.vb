@@ -31,7 +31,7 @@ Partial Public Class UpdateCC
                 LoadDataExpirationYear()
 
                 If (Request.QueryString("info") Is Nothing) Then
-                    rediectToResultPage(0)
+                    redirectToResultPage(0)
                 Else
                     ' The decrypted text is split on "[[!]]" into customer code, type, customer id
                     ' and raw token, in that order.
@@ -92,7 +92,7 @@ Partial Public Class UpdateCC
                             LoadImageForCC(accthist.PayMethod)
                             groundPay_CountryCode = accthist.GroundPay_CountryCode
                         Else
-                            rediectToResultPage(0)
+                            redirectToResultPage(0)
                         End If
 
                         Dim iLiveryWebServiceURL = Functions.GetILiveryWebServiceURL(hdCustCode.Value,
@@ -117,7 +117,7 @@ Partial Public Class UpdateCC
 
                         Functions.LoadCountryList(strconn, ddlCountry, groundPay_CountryCode, iSelected)
                     Else
-                        rediectToResultPage(0)
+                        redirectToResultPage(0)
                     End If
                 End If
             End If
@@ -154,7 +154,7 @@ Partial Public Class UpdateCC
         End Try
     End Sub
 
-    Private Sub rediectToResultPage(ByVal result As Integer, Optional ByVal iPaymentMethod As Integer = 0,
+    Private Sub redirectToResultPage(ByVal result As Integer, Optional ByVal iPaymentMethod As Integer = 0,
                                     Optional ByVal sToken As String = "")
         ' The payload is "code[!]result[!]method[!]token[!]" and is encrypted before it goes into
         ' the query string. This page sends result 0 for bad or missing input and 4 after a
@@ -216,7 +216,7 @@ Partial Public Class UpdateCC
                 Else
                     CreditCardHolderUsedForBillingAccountService.UpdateCreditCardHolderUsedForBillingAccount(hdCustomerID.Value, strconn, NameOnAccount.Value, currentDate.AddDays(-1), txtCardBilling.Text, Zip.Text, ProjectTools.Decrypt(hdtoken.Value), ddlCountry.SelectedValue)
                 End If
-                rediectToResultPage(4)
+                redirectToResultPage(4)
             Else
                 ' The loading indicator is hidden so the user can retry. When the call failed with
                 ' no response, no message text is set.
