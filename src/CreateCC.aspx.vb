@@ -66,7 +66,7 @@ Partial Public Class CreateCC
             Dim sBillToAddress, sCodeCountry As String
             Dim sZip As String
             Dim dAutoApproveAmount As Decimal
-            Dim exprationDay As Date
+            Dim expirationDay As Date
             Dim NameOnCard As String
             Dim sMonthExpDate, sYear As String
             Dim dtTicket As Date
@@ -119,7 +119,7 @@ Partial Public Class CreateCC
                     ' Expiry is the last day of the card's month: month "2" in a non-leap year
                     ' gives day 28; non-numeric month or year throws and is caught at the end of
                     ' Load.
-                    exprationDay = New Date(sYear, sMonthExpDate, DateTime.DaysInMonth(sYear, sMonthExpDate))
+                    expirationDay = New Date(sYear, sMonthExpDate, DateTime.DaysInMonth(sYear, sMonthExpDate))
                     sBillToAddress = txtCardBilling.Text
                     sZip = Zip.Text
                     ' Same BIN prefix and last four as CardLast4, but with the payment token
@@ -132,8 +132,8 @@ Partial Public Class CreateCC
                         modelResDetailLine = ResdetaillineService.GetTripByID(hdTripID.Value, m_ConnectString, 0)
                         If hdType.Value = 0 Then
                             ResdetailExtensionService.updateEncryptedCCDataResdetailExtensionbytripID(hdTripID.Value, CardToken, sCodeCountry, m_ConnectString)
-                            ResdetaillineService.UpdateCCInfo(hdTripID.Value, NameOnCard, CardLast4, exprationDay, sBillToAddress, sZip, paymentMethod, m_ConnectString)
-                            LogCreditCardChanges(modelResDetailLine, CardLast4, NameOnCard, exprationDay, sBillToAddress, sZip)
+                            ResdetaillineService.UpdateCCInfo(hdTripID.Value, NameOnCard, CardLast4, expirationDay, sBillToAddress, sZip, paymentMethod, m_ConnectString)
+                            LogCreditCardChanges(modelResDetailLine, CardLast4, NameOnCard, expirationDay, sBillToAddress, sZip)
                         End If
                     End If
 
@@ -152,12 +152,12 @@ Partial Public Class CreateCC
                         If hdType.Value = "1" Or hdType.Value = "3" Then
                             isCheck = hdInvoiceNumReq.Value
                         End If
-                        CustAcctHistService.AddAcctHist(hdTripID.Value, hdCustomerID.Value, m_ConnectString, NameOnCard, CardLast4, exprationDay, sBillToAddress, sZip, paymentMethod, CardToken, dtTicket, isCheck, hdEntityID.Value, sCodeCountry)
+                        CustAcctHistService.AddAcctHist(hdTripID.Value, hdCustomerID.Value, m_ConnectString, NameOnCard, CardLast4, expirationDay, sBillToAddress, sZip, paymentMethod, CardToken, dtTicket, isCheck, hdEntityID.Value, sCodeCountry)
 
                     ElseIf hdType.Value = "2" Then 'Add CC from billing account.
                         ' Type "2" stores the card against the billing account in hdEntityID
                         ' instead of a customer.
-                        CreditCardHolderUsedForBillingAccountService.AddCreditCardHolderUsedForBillingAccount(hdEntityID.Value, m_ConnectString, NameOnCard, CardLast4, exprationDay, sBillToAddress, sZip, paymentMethod, CardToken, dtTicket, hdInvoiceNumReq.Value, sCodeCountry)
+                        CreditCardHolderUsedForBillingAccountService.AddCreditCardHolderUsedForBillingAccount(hdEntityID.Value, m_ConnectString, NameOnCard, CardLast4, expirationDay, sBillToAddress, sZip, paymentMethod, CardToken, dtTicket, hdInvoiceNumReq.Value, sCodeCountry)
                     End If
 
                     ' Customer ID "0" sends the full card details as the redirect string: seven
@@ -233,7 +233,7 @@ Partial Public Class CreateCC
                     '*** Find Invoice Number Sent Date ***
                     Dim iCheckReq As Integer = ResdetailExtensionService.CheckiDataCustomerReq(hdInvoiceNumReq.Value, m_ConnectString, dtTicket)
                     Dim dtNow As Date = Functions.GetDateTimeStamp(m_ConnectString)
-                    Dim hours As Integer = Functions.GetExprireInHour(m_ConnectString)
+                    Dim hours As Integer = Functions.GetExpireInHour(m_ConnectString)
                     ' The link lives for the configured number of hours after its ticket time:
                     ' with 48 hours, a link issued at noon on Monday stops working after noon on
                     ' Wednesday, compared against the database clock.

@@ -132,8 +132,8 @@ Public Class InvoicePayment
                         Return
                     End If
                     Dim dtDateTimeStamp As Date = CDate(Functions.GetDateTimeStamp(m_ConnectString))
-                    Dim nExprireInHour As Integer = Functions.GetExprireInHour(m_ConnectString)
-                    If DateTime.Compare(dtDateTimeStamp, dtSentDate.AddHours(nExprireInHour)) > 0 Then
+                    Dim nExpireInHour As Integer = Functions.GetExpireInHour(m_ConnectString)
+                    If DateTime.Compare(dtDateTimeStamp, dtSentDate.AddHours(nExpireInHour)) > 0 Then
                         divMessage.InnerHtml = "Your Link Has Expired!."
                         divMessage.Visible = True
                         divcontain.Visible = False
@@ -142,15 +142,15 @@ Public Class InvoicePayment
                         Return
                     End If
 
-                    Dim sReultMessage As Integer = 0
+                    Dim iUpdateStatus As Integer = 0
 
-                    If sReultMessage <> GroundPayAPI.PaymethodUpdateStatus.Success Then
+                    If iUpdateStatus <> GroundPayAPI.PaymethodUpdateStatus.Success Then
                         divMessage.Visible = True
                         divcontain.Visible = False
                         hostedPaymentAccountIdform.Visible = False
-                        If (sReultMessage = GroundPayAPI.PaymethodUpdateStatus.CallELROLIA_Card_Failed) Then ' call ELROLIA Card failed
+                        If (iUpdateStatus = GroundPayAPI.PaymethodUpdateStatus.CallELROLIA_Card_Failed) Then ' call ELROLIA Card failed
                             Me.redirectToResultPage(GroundPayAPI.UpdateResult.Card_failed)
-                        ElseIf (sReultMessage = GroundPayAPI.PaymethodUpdateStatus.Invalid_Link) Then
+                        ElseIf (iUpdateStatus = GroundPayAPI.PaymethodUpdateStatus.Invalid_Link) Then
                             Me.redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                         Else 'internal error
                             Me.redirectToResultPage(GroundPayAPI.UpdateResult.Unkown)
@@ -169,7 +169,7 @@ Public Class InvoicePayment
                     lblInvoiceCode.Text = "Invoice: #" & hdTripID.Value
                     lblInvoiceDate.Text = "Invoice Date: " & Format(dtDateTimeStamp, "MM/dd/yyyy")
                     LlblInvoiceDueDate.Text = "Due Date: " & Format(dtDateTimeStamp, "MM/dd/yyyy")
-                    GetInforCustomerbyCustomerID(hdCustomerID.Value)
+                    GetCustomerInfoByCustomerID(hdCustomerID.Value)
 
                     Dim sCountry As String = Functions.GetDefaultCountry(m_ConnectString)
                     Functions.LoadCountryList(m_ConnectString, ddlCountry, sCountry, 0)
@@ -300,7 +300,7 @@ Public Class InvoicePayment
         End Try
         Return curTotalBalance
     End Function
-    Private Sub GetInforCustomerbyCustomerID(ByVal customerID As String)
+    Private Sub GetCustomerInfoByCustomerID(ByVal customerID As String)
         Try
             Dim sSQL As String = "select address2,city,Zip,State,country, company, first_name, last_name, email from customer where customerid=@customerid"
             Using connCust As New SqlConnection(m_ConnectString)

@@ -20,7 +20,7 @@ Public Class Functions
     End Function
 
     ''' <summary>How many hours a link lives after its ticket date (setting ExpireInHour).</summary>
-    Public Shared Function GetExprireInHour(sConnectString As String) As Integer
+    Public Shared Function GetExpireInHour(sConnectString As String) As Integer
         Return CInt(Utils.ObjectToDec(GetSetting("ExpireInHour", sConnectString)))
     End Function
 
