@@ -49,8 +49,7 @@ Partial Public Class CreateCC
     Private Sub CreateCC_Load(sender As Object, e As EventArgs) Handles Me.Load
         loading.Style.Add("display", "block")
         Try
-            Dim gp As New GroundPay()
-            ' This form value decides between the pre-auth branch and first-load branch at 418,
+            ' This form value decides between the pre-auth branch and the first-load branch below,
             ' independently of IsPostBack.
             Dim hostedPaymentAccountId = Request.Form("HostedPaymentsAccountId")
             ' Must run before any hidden field is read: on the return post the link values come
@@ -97,7 +96,7 @@ Partial Public Class CreateCC
                 ElseIf json.isSuccessful Then
                     ' Checked again with Date.MinValue before anything is written; any nonzero
                     ' status ends the request here with no update, message or redirect.
-                    Dim checkReq As String = ResdetailExtensionService.CheckiDataCustomerReq(hdInvoiceNumReq.Value, m_ConnectString, Date.MinValue)
+                    Dim checkReq As Integer = ResdetailExtensionService.CheckiDataCustomerReq(hdInvoiceNumReq.Value, m_ConnectString, Date.MinValue)
                     If checkReq <> 0 Then
                         Return
                     End If
@@ -209,19 +208,19 @@ Partial Public Class CreateCC
                             End If
                         Else
                             ' A decoded value with fewer than two parts is treated as an expired
-                            ' link and redirects with result 0.
+                            ' link and redirects with result Invalid_Link.
                             divMessage.InnerHtml = "Your Link Has Expired!."
                             divMessage.Visible = True
                             divcontain.Visible = False
                             hdTripID.Value = ""
-                            redirectToResultPage(0)
+                            redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                             Return
                         End If
                     Else
                         divMessage.InnerHtml = "Your Link Is Invalid!."
                         divMessage.Visible = True
                         divcontain.Visible = False
-                        redirectToResultPage(0)
+                        redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                         Return
                     End If
                     If hdLcType.Value = 1 Then
@@ -242,13 +241,13 @@ Partial Public Class CreateCC
                         divMessage.Visible = True
                         divcontain.Visible = False
                         hdTripID.Value = ""
-                        redirectToResultPage(0)
+                        redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                         Return
                     End If
 
                     ' A nonzero status hides the form and redirects: 1 maps to result 2, 4 to
-                    ' result 3, anything else to 0. Because the redirect does not end the
-                    ' response, the rest of this block still runs.
+                    ' result 3, anything else to Invalid_Link. Because the redirect does not end
+                    ' the response, the rest of this block still runs.
                     If iCheckReq <> 0 Then
                         divMessage.Visible = True
                         divcontain.Visible = False
@@ -258,7 +257,7 @@ Partial Public Class CreateCC
                         ElseIf iCheckReq = 4 Then
                             redirectToResultPage(3)
                         Else
-                            redirectToResultPage(0)
+                            redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                         End If
                     End If
                     divSuccessMessage.Visible = False

@@ -85,7 +85,7 @@ Public Class InvoicePayment
                 Dim result As GroundpayResponse = CallChargeByHostedPaymentsAccountId(sURL, sParams)
                 If result Is Nothing Then
                     Me.redirectToResultPage(GroundPayAPI.UpdateResult.Card_failed)
-                ElseIf result.isSuccessful = True Then
+                ElseIf result.isSuccessful Then
                     divMessage.InnerHtml = "Your credit card has already been added."
                     divMessage.Visible = True
                     divcontain.Visible = False
@@ -95,7 +95,7 @@ Public Class InvoicePayment
                         If Not String.IsNullOrEmpty(sCardAdded) AndAlso sCardAdded.Equals("1") Then ' already processed
                             Return
                         End If
-                        Dim resOld As ResDetailLine = ResdetaillineService.GetTripByID(CInt(hdTripID.Value), m_ConnectString, 0)
+                        Dim resOld As ResDetailLine = ResdetaillineService.GetTripByID(hdTripID.Value, m_ConnectString, 0)
 
                         Dim paymentMethod As Integer = Utils.GetPaymentMethodByCardType(result.accountDetails.paymentMethod)
                         Dim sCustomerAcct As String = Left(result.accountDetails.cardBIN, 4) & "XXX" & result.accountDetails.paymentAccountLast4
@@ -112,7 +112,6 @@ Public Class InvoicePayment
                 End If
             ElseIf Not IsPostBack Then
                 If Request.QueryString("Info") IsNot Nothing Then
-                    Dim QSInfo = ProjectTools.Decrypt(Request.QueryString("Info"))
                     Dim aQSInfo() As String = Split(ProjectTools.Decrypt(Request.QueryString("Info")), "[[!]]")
                     Dim dtSentDate As Date
                     'check if link has expired
@@ -128,21 +127,21 @@ Public Class InvoicePayment
                         divMessage.Visible = True
                         divcontain.Visible = False
                         hdTripID.Value = ""
-                        redirectToResultPage(0)
+                        redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                         Return
                     End If
-                    Dim dtDateTimeStamp As Date = CDate(Functions.GetDateTimeStamp(m_ConnectString))
+                    Dim dtDateTimeStamp As Date = Functions.GetDateTimeStamp(m_ConnectString)
                     Dim nExpireInHour As Integer = Functions.GetExpireInHour(m_ConnectString)
                     If DateTime.Compare(dtDateTimeStamp, dtSentDate.AddHours(nExpireInHour)) > 0 Then
                         divMessage.InnerHtml = "Your Link Has Expired!."
                         divMessage.Visible = True
                         divcontain.Visible = False
                         hdTripID.Value = ""
-                        redirectToResultPage(0)
+                        redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                         Return
                     End If
 
-                    Dim iUpdateStatus As Integer = 0
+                    Dim iUpdateStatus As Integer = GroundPayAPI.PaymethodUpdateStatus.Success
 
                     If iUpdateStatus <> GroundPayAPI.PaymethodUpdateStatus.Success Then
                         divMessage.Visible = True
@@ -159,7 +158,7 @@ Public Class InvoicePayment
                     divSuccessMessage.Visible = False
                     hdTripID.Value = aQSInfo(0)
                     hdCustomerID.Value = aQSInfo(1)
-                    Dim contactName As String = CustomerService.GetContactNameByCustomerID(CInt(aQSInfo(1)), m_ConnectString)
+                    Dim contactName As String = CustomerService.GetContactNameByCustomerID(aQSInfo(1), m_ConnectString)
                     If contactName.Equals("") Then
                         contactName = CustomerService.GetNameByCustomerID(aQSInfo(1), m_ConnectString)
                     End If
@@ -281,7 +280,7 @@ Public Class InvoicePayment
         Return authenticationKey
     End Function
     Private Function GetTotalbyTripId(ByVal tripID As String) As Decimal
-        Dim curTotalBalance = CType("0.0", Decimal)
+        Dim curTotalBalance As Decimal = 0
         Try
             Dim SQL As String = "select TotalDue from Reservations where tripid=@tripid"
             Using connCust As New SqlConnection(m_ConnectString)

@@ -31,7 +31,7 @@ Partial Public Class UpdateCC
                 LoadDataExpirationYear()
 
                 If (Request.QueryString("info") Is Nothing) Then
-                    redirectToResultPage(0)
+                    redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                 Else
                     ' The decrypted text is split on "[[!]]" into customer code, type, customer id
                     ' and raw token, in that order.
@@ -92,7 +92,7 @@ Partial Public Class UpdateCC
                             LoadImageForCC(accthist.PayMethod)
                             groundPay_CountryCode = accthist.GroundPay_CountryCode
                         Else
-                            redirectToResultPage(0)
+                            redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                         End If
 
                         Dim iLiveryWebServiceURL = Functions.GetILiveryWebServiceURL(hdCustCode.Value,
@@ -117,7 +117,7 @@ Partial Public Class UpdateCC
 
                         Functions.LoadCountryList(strconn, ddlCountry, groundPay_CountryCode, iSelected)
                     Else
-                        redirectToResultPage(0)
+                        redirectToResultPage(GroundPayAPI.UpdateResult.Invalid_Link)
                     End If
                 End If
             End If
@@ -157,7 +157,7 @@ Partial Public Class UpdateCC
     Private Sub redirectToResultPage(ByVal result As Integer, Optional ByVal iPaymentMethod As Integer = 0,
                                     Optional ByVal sToken As String = "")
         ' The payload is "code[!]result[!]method[!]token[!]" and is encrypted before it goes into
-        ' the query string. This page sends result 0 for bad or missing input and 4 after a
+        ' the query string. This page sends Invalid_Link for bad or missing input and 4 after a
         ' successful update.
         Dim str As String = String.Format("{0}[!]{1}[!]{2}[!]{3}[!]", hdCustCode.Value, result, iPaymentMethod, sToken)
 
