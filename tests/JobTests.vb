@@ -13,7 +13,7 @@ Public Class JobTests
     End Function
 
     <Test>
-    Public Sub A_CreateCC_Link_FillsThePageOrEndsOnResult()
+    Public Sub CreateCC_Link_FillsThePageOrEndsOnResult()
         Dim page As Site = Site.Open(Site.Link("CreateCC", "5002", "1002", "LIMO1", "REQ-101"))
         StringAssert.Contains("5002", page.Body)
         StringAssert.Contains("Maria Lopez", page.Body)
@@ -27,7 +27,7 @@ Public Class JobTests
     End Sub
 
     <Test>
-    Public Sub B_CreateCC_HostedCard_IsStoredForTheLinkType()
+    Public Sub CreateCC_HostedCard_IsStoredForTheLinkType()
         Dim page As Site = PostCard(Site.Link("CreateCC", "5003", "1001", "LIMO1", "REQ-B1"), Site.RegisterCard("5555555555554444"), "5 Elm St")
         Assert.AreEqual(1, page.ResultCode())
         Assert.AreEqual("5555XXX4444", Site.Query("select CustomerAcct from ResDetailLine where TripID = 5003"))
@@ -46,14 +46,14 @@ Public Class JobTests
     End Sub
 
     <Test>
-    Public Sub C_AuthenticationKey_IsRenderedOrMinus9999()
+    Public Sub AuthenticationKey_IsRenderedOrMinus9999()
         StringAssert.IsMatch("eBalance = ""[0-9a-f]{32}""", Site.Open(Site.Link("CreateCC", "5001", "1001", "LIMO1", "REQ-C1")).Body)
         StringAssert.IsMatch("eBalance = ""[0-9a-f]{32}""", Site.Open(Site.Link("InvoicePayment", "5001", "1001", "LIMO1")).Body)
         StringAssert.Contains("eBalance = ""-9999""", Site.Open("InvoicePayment.aspx").Body)
     End Sub
 
     <Test>
-    Public Sub D_UpdateCC_Link_ShowsTheStoredCard()
+    Public Sub UpdateCC_Link_ShowsTheStoredCard()
         Dim page As Site = Site.Open(Site.Link("UpdateCC", "LIMO1", "1", "1001", "4111seedtoken1111"))
         StringAssert.Contains("4111XXX1111", page.Body)
         StringAssert.Contains("Image/visa_new.svg", page.Body)
@@ -67,7 +67,7 @@ Public Class JobTests
     End Sub
 
     <Test>
-    Public Sub E_UpdateCC_Submit_UpdatesTheRecord()
+    Public Sub UpdateCC_Submit_UpdatesTheRecord()
         Dim sLink As String = Site.Link("UpdateCC", "LIMO1", "2", "BA-100", "3782seedtoken0005")
         Dim form As Dictionary(Of String, String) = Site.Open(sLink).Form()
         form("ddlHostedExpirationMonth") = "02"
@@ -80,7 +80,7 @@ Public Class JobTests
     End Sub
 
     <Test>
-    Public Sub F_InvoicePayment_Link_ShowsTheInvoice()
+    Public Sub InvoicePayment_Link_ShowsTheInvoice()
         Dim page As Site = Site.Open(Site.Link("InvoicePayment", "5002", "1002", "LIMO1"))
         StringAssert.Contains("Total: 89.99$", page.Body)
         StringAssert.Contains("Invoice: #5002", page.Body)
@@ -93,7 +93,7 @@ Public Class JobTests
     End Sub
 
     <Test>
-    Public Sub G_InvoicePayment_Charge_LogsTheCardChanges()
+    Public Sub InvoicePayment_Charge_LogsTheCardChanges()
         Dim sLink As String = Site.Link("InvoicePayment", "5002", "1002", "LIMO1")
         Dim form As Dictionary(Of String, String) = Site.Open(sLink).Form()
         form("HostedPaymentsAccountId") = Site.RegisterCard("6011111111111117")
@@ -105,7 +105,7 @@ Public Class JobTests
     End Sub
 
     <Test>
-    Public Sub H_Result_ShowsTheMessageForEachCode()
+    Public Sub Result_ShowsTheMessageForEachCode()
         Dim messages As New List(Of String)
         For Each iCode In {0, 1, 2, 3, 4, 5, 6}
             messages.Add(Site.Open("Result.aspx?result=" & ProjectTools.Encrypt($"LIMO1[!]{iCode}[!]0[!][!]")).Body)
