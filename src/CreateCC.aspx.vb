@@ -60,7 +60,7 @@ Partial Public Class CreateCC
             End If
             Dim json As GroundpayResponse
             Dim sURL, sParamPreAuthByHostedPaymentsAccountId As String
-            Dim CardLast4 As String
+            Dim MaskedCardNumber As String
             Dim isCheck As String
             Dim sBillToAddress, sCodeCountry As String
             Dim sZip As String
@@ -111,7 +111,7 @@ Partial Public Class CreateCC
                     End If
                     ' First four BIN digits, "XXX", then the last four: BIN "411111" with last
                     ' four "1111" gives "4111XXX1111".
-                    CardLast4 = Left(json.accountDetails.cardBIN, 4) + "XXX" + json.accountDetails.paymentAccountLast4
+                    MaskedCardNumber = Left(json.accountDetails.cardBIN, 4) + "XXX" + json.accountDetails.paymentAccountLast4
                     NameOnCard = Utils.ObjectToString(json.accountDetails.nameOnAccount)
                     sMonthExpDate = Utils.ObjectToString(json.accountDetails.expirationMonth)
                     sYear = Utils.ObjectToString(json.accountDetails.expirationYear)
@@ -121,7 +121,7 @@ Partial Public Class CreateCC
                     expirationDay = New Date(sYear, sMonthExpDate, DateTime.DaysInMonth(sYear, sMonthExpDate))
                     sBillToAddress = txtCardBilling.Text
                     sZip = Zip.Text
-                    ' Same BIN prefix and last four as CardLast4, but with the payment token
+                    ' Same BIN prefix and last four as MaskedCardNumber, but with the payment token
                     ' between them instead of "XXX".
                     CardToken = Left(json.accountDetails.cardBIN, 4) + json.token + json.accountDetails.paymentAccountLast4
                     If hdTripID.Value > "" And hdType.Value = "0" Then
@@ -131,8 +131,8 @@ Partial Public Class CreateCC
                         modelResDetailLine = ResdetaillineService.GetTripByID(hdTripID.Value, m_ConnectString, 0)
                         If hdType.Value = 0 Then
                             ResdetailExtensionService.updateEncryptedCCDataResdetailExtensionbytripID(hdTripID.Value, CardToken, sCodeCountry, m_ConnectString)
-                            ResdetaillineService.UpdateCCInfo(hdTripID.Value, NameOnCard, CardLast4, expirationDay, sBillToAddress, sZip, paymentMethod, m_ConnectString)
-                            LogCreditCardChanges(modelResDetailLine, CardLast4, NameOnCard, expirationDay, sBillToAddress, sZip)
+                            ResdetaillineService.UpdateCCInfo(hdTripID.Value, NameOnCard, MaskedCardNumber, expirationDay, sBillToAddress, sZip, paymentMethod, m_ConnectString)
+                            LogCreditCardChanges(modelResDetailLine, MaskedCardNumber, NameOnCard, expirationDay, sBillToAddress, sZip)
                         End If
                     End If
 
@@ -151,12 +151,12 @@ Partial Public Class CreateCC
                         If hdType.Value = "1" Or hdType.Value = "3" Then
                             isCheck = hdInvoiceNumReq.Value
                         End If
-                        CustAcctHistService.AddAcctHist(hdTripID.Value, hdCustomerID.Value, m_ConnectString, NameOnCard, CardLast4, expirationDay, sBillToAddress, sZip, paymentMethod, CardToken, dtTicket, isCheck, hdEntityID.Value, sCodeCountry)
+                        CustAcctHistService.AddAcctHist(hdTripID.Value, hdCustomerID.Value, m_ConnectString, NameOnCard, MaskedCardNumber, expirationDay, sBillToAddress, sZip, paymentMethod, CardToken, dtTicket, isCheck, hdEntityID.Value, sCodeCountry)
 
                     ElseIf hdType.Value = "2" Then 'Add CC from billing account.
                         ' Type "2" stores the card against the billing account in hdEntityID
                         ' instead of a customer.
-                        CreditCardHolderUsedForBillingAccountService.AddCreditCardHolderUsedForBillingAccount(hdEntityID.Value, m_ConnectString, NameOnCard, CardLast4, expirationDay, sBillToAddress, sZip, paymentMethod, CardToken, dtTicket, hdInvoiceNumReq.Value, sCodeCountry)
+                        CreditCardHolderUsedForBillingAccountService.AddCreditCardHolderUsedForBillingAccount(hdEntityID.Value, m_ConnectString, NameOnCard, MaskedCardNumber, expirationDay, sBillToAddress, sZip, paymentMethod, CardToken, dtTicket, hdInvoiceNumReq.Value, sCodeCountry)
                     End If
 
                     ' Customer ID "0" sends the full card details as the redirect string: seven
@@ -164,7 +164,7 @@ Partial Public Class CreateCC
                     ' followed by "[!]". Otherwise hdLcType "1" adds only the token and other link
                     ' types send only the method.
                     If hdCustomerID.Value = "0" Then
-                        CardInfo = String.Format("{0}[!]{1}[!]{2}[!]{3}[!]{4}[!]{5}[!]{6}", hdCustCode.Value, 1, paymentMethod, CardToken, NameOnCard, CardLast4, sYear)
+                        CardInfo = String.Format("{0}[!]{1}[!]{2}[!]{3}[!]{4}[!]{5}[!]{6}", hdCustCode.Value, 1, paymentMethod, CardToken, NameOnCard, MaskedCardNumber, sYear)
                         StrCardNumberToken = String.Format("{0}[!]{1}[!]{2}[!]{3}[!]{4}[!]", CardInfo, sMonthExpDate, sBillToAddress, sZip, sCodeCountry)
                         redirectToResultPage(1, paymentMethod, CardToken, StrCardNumberToken)
                     ElseIf hdLcType.Value = "1" Then

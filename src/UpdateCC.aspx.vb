@@ -52,7 +52,7 @@ Partial Public Class UpdateCC
 
                         Dim strconn = Functions.GetConnectStringByCustCode(hdCustCode.Value)
 
-                        Dim currentDate As Date
+                        Dim expirationDate As Date
                         Dim accthist As CustAcctHist = Nothing
                         ' Type "1" reads a customer's card history and shows the contact name, "3"
                         ' reads by company, and any other type reads the billing-account card
@@ -76,14 +76,14 @@ Partial Public Class UpdateCC
                         If (Not accthist Is Nothing) Then
                             txtCardNumber.InnerHtml = accthist.CustomerAcct
                             NameOnAccount.Value = accthist.AcctName
-                            currentDate = accthist.Card_ExpDt
+                            expirationDate = accthist.Card_ExpDt
                             ' Formatting with "00" makes the month match the list values "01"
                             ' through "12"; for example, March becomes "03".
-                            ddlHostedExpirationMonth.SelectedValue = currentDate.Month.ToString("00")
+                            ddlHostedExpirationMonth.SelectedValue = expirationDate.Month.ToString("00")
                             ' A card that expired before this year has no year in the list and
                             ' keeps the first year shown.
-                            If ddlHostedExpirationYear.Items.FindByValue(currentDate.Year) IsNot Nothing Then
-                                ddlHostedExpirationYear.SelectedValue = currentDate.Year
+                            If ddlHostedExpirationYear.Items.FindByValue(expirationDate.Year) IsNot Nothing Then
+                                ddlHostedExpirationYear.SelectedValue = expirationDate.Year
                             End If
                             txtCardBilling.Text = accthist.Card_Street
                             Zip.Text = accthist.Card_zip
